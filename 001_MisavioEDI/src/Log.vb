@@ -1,0 +1,3 @@
+Friend Class Log
+
+End Class
