@@ -640,7 +640,8 @@ Public Class ClientForm
                     V_Log.WriteLog(String.Format("発行先: {0}", element.Certificate.Subject))
                     V_Log.WriteLog(String.Format("発行者: {0}", element.Certificate.Issuer))
                     V_Log.WriteLog(String.Format("有効期間: {0} から {1}", element.Certificate.GetEffectiveDateString(), element.Certificate.GetExpirationDateString()))
-                    For i As Integer = 0 To element.ChainElementStatus.Length - 1
+                    ' Mono hands in chain elements whose ChainElementStatus is Nothing.
+                    For i As Integer = 0 To If(element.ChainElementStatus, New System.Security.Cryptography.X509Certificates.X509ChainStatus() {}).Length - 1
                         V_Log.WriteLog(String.Format("Status: {0}", element.ChainElementStatus(i).Status))
                         V_Log.WriteLog(String.Format("StatusInformation: {0}", element.ChainElementStatus(i).StatusInformation))
                     Next
@@ -746,10 +747,13 @@ Public Class ClientForm
         V_Log.WriteLog("終了")
     End Sub
 
-    Private Sub frmClient_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub frmClient_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         '--- 最小化ボタンだけでウィンドウを閉じる(タスクトレイにだけアイコンを表示する）;
-        e.Cancel = True ' 閉じるボタンなどによる終了をキャンセルする
-        Me.Visible = False ' フォームを見えなくする
+        ' Application.Exit (終了) passes: Mono raises this before it quits, .NET does not.
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True ' 閉じるボタンなどによる終了をキャンセルする
+            Me.Visible = False ' フォームを見えなくする
+        End If
     End Sub
 
     Private Sub notifyICon_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles notifyICon.DoubleClick
