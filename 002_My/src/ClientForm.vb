@@ -260,6 +260,7 @@ Public Class ClientForm
         Config.SslL = V_udtUser.strSslL
         Config.SslS = V_udtUser.strSslS
         Config.SslC = V_udtUser.strSslC
+        Config.SslIssureCN = V_udtUser.strSslIssuerCN
         Config.CfgBtn = 0
 
         If Config.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
@@ -788,7 +789,7 @@ Public Class ClientForm
 
     End Sub
 
-    Private Sub DownloadToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDownload.Click, btnEdit.Click
+    Private Sub DownloadToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDownload.Click
         If V_Thread Is Nothing Then
             M_UpdateButton(False)
             M_StartDownloadThread(V_udtUser.strDat1Path)
