@@ -69,6 +69,38 @@ Public Class ClientFormTests
         Assert.Contains("クライアント処理開始:終了(1)", ReadLog())
     End Sub
 
+    <Fact>
+    Public Sub TrayDoubleClick_ShowsTheWindow_WithoutRunningTheStartAgain()
+        NewWorkFolder()
+        Dim client As ClientForm = Nothing
+        Dim t As New Threading.Thread(
+            Sub()
+                client = New ClientForm
+                Application.Run(client)
+            End Sub)
+        t.IsBackground = True
+        Answer("btnManual", True) ' 詳細, then 部分開始
+        t.Start()
+        Do Until File.Exists(Path.Combine("log", "EDI.log")) AndAlso ReadLog().Contains("クライアント処理開始:終了(0)")
+            Threading.Thread.Sleep(50)
+        Loop
+
+        client.Invoke(New MethodInvoker(AddressOf client.Close)) ' hides to the tray
+        client.BeginInvoke(New MethodInvoker(Sub() CallPrivate(client, "notifyICon_DoubleClick", client, EventArgs.Empty)))
+        ' Runs once the handler has ended, or from the loop of a dialog it opened.
+        Dim dialogs As ConfigForm() = CType(client.Invoke(Function() Application.OpenForms.OfType(Of ConfigForm).ToArray()), ConfigForm())
+        client.Invoke(New MethodInvoker(
+            Sub()
+                For Each f As ConfigForm In dialogs
+                    f.Close()
+                Next
+                CType(GetPrivate(client, "btnQuit"), Button).PerformClick()
+            End Sub))
+        Assert.True(t.Join(30000))
+        Assert.Empty(dialogs)
+        Assert.Single(ReadLog().Split({vbCrLf}, StringSplitOptions.None).Where(Function(line) line.EndsWith(">開始")))
+    End Sub
+
 End Class
 
 Public Class TransferTests

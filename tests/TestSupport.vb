@@ -56,9 +56,9 @@ Friend Module TestSupport
 
     ''' <summary>
     ''' Waits on another thread for the next MsgBoxForm or ConfigForm and presses the button with
-    ''' that field name (Nothing closes the form).
+    ''' that field name (Nothing closes the form), after showing the settings dialog's details if asked.
     ''' </summary>
-    Public Sub Answer(ByVal strButton As String)
+    Public Sub Answer(ByVal strButton As String, Optional ByVal bDetails As Boolean = False)
         Dim t As New Threading.Thread(
             Sub()
                 For i As Integer = 1 To 600
@@ -68,6 +68,7 @@ Friend Module TestSupport
                             If (TypeOf f Is MsgBoxForm Or TypeOf f Is ConfigForm) AndAlso f.IsHandleCreated AndAlso f.Visible Then
                                 f.Invoke(New MethodInvoker(
                                     Sub()
+                                        If bDetails Then CallPrivate(f, "M_SetCfgBtn", 1)
                                         If strButton Is Nothing Then f.Close() Else CType(GetPrivate(f, strButton), Button).PerformClick()
                                     End Sub))
                                 Return

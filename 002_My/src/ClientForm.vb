@@ -741,6 +741,8 @@ Public Class ClientForm
     End Sub
 
     Private Sub frmClient_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The start runs once: Mono raises Load again each time it makes the window handle anew.
+        RemoveHandler MyBase.Load, AddressOf frmClient_Load
         M_Init()
     End Sub
 
