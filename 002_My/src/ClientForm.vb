@@ -159,8 +159,11 @@ Public Class ClientForm
         End If
         V_Thread = Nothing
         M_Close()
-        notifyICon.Visible = False
-        Application.Exit()
+        ' On the window's thread: from this one, hiding the tray icon deadlocks under Mono.
+        Me.Invoke(New MethodInvoker(Sub()
+                                        notifyICon.Visible = False
+                                        Application.Exit()
+                                    End Sub))
     End Sub
 
     '********************************************************************
