@@ -145,12 +145,17 @@ Public Class TransferTests
     End Sub
 
     <Fact>
-    Public Sub Connect_RefusesACertificateWithAnotherSubject()
-        NewWorkFolder()
-        Using server As New StandInServer(Dat1, "other.pfx")
-            Dim client As ClientForm = NewClient(server.Port, "user", "pass")
-            Assert.NotEqual(0, CInt(CallPrivate(client, "M_DownloadFile", "data\dat1.txt")))
-            Assert.Contains("認証:False", ReadLog())
+    Public Sub Connect_RefusesACertificateWhoseSubjectOrIssuerDiffersFromTheSettings()
+        Using server As New StandInServer(Dat1)
+            ' The certificate is OU=it, issued by CN=misavio.
+            For Each setting As String() In {New String() {"OU", "sales"}, New String() {"IssuerCN", "other"}}
+                NewWorkFolder()
+                Misavio.EDI.IniFileBin.WriteBinIniFile("SSL", setting(0), setting(1), "data\user.dat")
+                Dim client As ClientForm = NewClient(server.Port, "user", "pass")
+                Assert.NotEqual(0, CInt(CallPrivate(client, "M_DownloadFile", "data\dat1.txt")))
+                Assert.False(File.Exists(Path.Combine("data", "dat1.txt")))
+                Assert.Contains("認証:False", ReadLog())
+            Next
         End Using
     End Sub
 

@@ -95,7 +95,7 @@ Friend Class StandInServer
     Public ReadOnly Dat1Path As String
     Private ReadOnly V_process As Process
 
-    Public Sub New(ByVal dat1 As Byte(), Optional ByVal strCert As String = "server.pfx")
+    Public Sub New(ByVal dat1 As Byte())
         Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         free.Start()
         Port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
@@ -103,11 +103,11 @@ Friend Class StandInServer
         Dat1Path = Path.Combine(Path.GetTempPath(), "edi-server-" & Guid.NewGuid().ToString("N") & ".txt")
         File.WriteAllBytes(Dat1Path, dat1)
         Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(dir, "stubs", strCert))
+        Do Until File.Exists(Path.Combine(dir, "stubs", "server.pfx"))
             dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
         Loop
         Dim info As New ProcessStartInfo("mono", String.Format("""{0}"" {1} user pass ""{2}"" ""{3}""",
-            Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EdiServer.exe"), Port, Dat1Path, Path.Combine(dir, "stubs", strCert)))
+            Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EdiServer.exe"), Port, Dat1Path, Path.Combine(dir, "stubs", "server.pfx")))
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
         V_process = Process.Start(info)
