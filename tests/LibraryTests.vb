@@ -18,6 +18,20 @@ Public Class LogFormTests
         Assert.Matches("^\d{14}>ログ5\r\n\d{14}>ログ6\r\n$", File.ReadAllText(Path.Combine(dir, "test.001.log"), sjis))
         Assert.Matches("^\d{14}>ログ3\r\n\d{14}>ログ4\r\n$", File.ReadAllText(Path.Combine(dir, "test.002.log"), sjis))
         Assert.False(File.Exists(Path.Combine(dir, "test.003.log")))
+
+        ' Two threads logging at once near the limit: no line is lost, every call succeeds.
+        log = New LogForm(Path.Combine(dir, "race"), 100, 500, 0)
+        Dim results As New Concurrent.ConcurrentBag(Of Integer)
+        Dim writers As Threading.Thread() = {1, 2}.Select(Function(t) New Threading.Thread(
+            Sub()
+                For i As Integer = 1 To 200
+                    results.Add(log.WriteLog("t" & t & "-" & i))
+                Next
+            End Sub)).ToArray()
+        Array.ForEach(writers, Sub(w) w.Start())
+        Array.ForEach(writers, Sub(w) w.Join())
+        Assert.All(results, Sub(r) Assert.Equal(0, r))
+        Assert.Equal(400, Directory.GetFiles(dir, "race*.log").Sum(Function(f) File.ReadAllLines(f).Length))
     End Sub
 
 End Class

@@ -12,6 +12,8 @@ Public Class LogForm
     Private Shared V_nLogFileBackupNum As Integer = 999
     'ログ表示フラグ
     Private Shared V_nShowFlg As Integer
+    'ログファイル書込みの排他（全インスタンス共通）
+    Private Shared ReadOnly V_syncLog As New Object
 
 #End Region
 
@@ -82,9 +84,11 @@ Public Class LogForm
     ''' <param name="nShowFlg">ログを表示するかの制御フラグ（0=非表示,!0=表示）</param>
     Public Sub SetShow(ByVal nShowFlg As Integer)
         On Error Resume Next
-        ' The form is shown whatever the flag; the flag only controls echoing in WriteLog.
+        ' The flag also controls echoing in WriteLog.
         V_nShowFlg = nShowFlg
-        If Not (Me.Visible) Then
+        If nShowFlg = 0 Then
+            Me.Hide()
+        ElseIf Not (Me.Visible) Then
             Me.Show()
         End If
     End Sub 'SetShow
@@ -97,17 +101,18 @@ Public Class LogForm
         Dim nRet As Integer = 0
         Try
             Dim strOutputMsg As String
-            SyncLock strMsg
+            SyncLock V_syncLog
                 'タイムスタンプとシステム区分を付ける
                 strOutputMsg = Format(DateTime.Now, "yyyyMMddHHmmss") & ">" & strMsg & Chr(&HD) & Chr(&HA)
                 'ログファイル書込み
                 nRet = M_WriteFile(V_strLogFileName, strOutputMsg)
-                ' Any non-zero flag echoes the message to the screen.
-                If V_nShowFlg Then
-                    'ログを表示
-                    M_ShowMessage(strOutputMsg)
-                End If
             End SyncLock
+            ' Any non-zero flag echoes the message to the screen, outside the lock: M_ShowMessage
+            ' waits for the window's thread, which may itself be waiting to log.
+            If V_nShowFlg Then
+                'ログを表示
+                M_ShowMessage(strOutputMsg)
+            End If
         Catch
             '例外発生
             nRet = 1
