@@ -57,6 +57,11 @@ Public Class IniFileBinTests
         Assert.Equal("443", sb.ToString())
         IniFileBin.ReadBinIniFile("User", "Name", "none", sb, 0, strPath & ".missing")
         Assert.Equal("none", sb.ToString())
+
+        ' A settings file that can't be read is left as it is, and the write reports the failure.
+        File.WriteAllText(strPath, "[User]" & vbCrLf & "Name=tanaka")
+        Assert.NotEqual(0, IniFileBin.WriteBinIniFile("User", "Port", "11000", strPath))
+        Assert.Equal("[User]" & vbCrLf & "Name=tanaka", File.ReadAllText(strPath))
     End Sub
 
 End Class

@@ -45,8 +45,10 @@ Public Class IniFileBin
 
         On Error Resume Next
 
-        ' READ DATA FROM BINARY INI FILE
-        GetFromBinIniFileToString(strData, strFileName)
+        ' READ DATA FROM BINARY INI FILE (AN EXISTING FILE THAT CAN'T BE READ IS NOT OVERWRITTEN)
+        If GetFromBinIniFileToString(strData, strFileName) <> 0 And File.Exists(strFileName) Then
+            Return 1
+        End If
 
         ' Split the Binary Data if exists or Null
         Dim arrstrLines As String() = Nothing
@@ -93,7 +95,7 @@ Public Class IniFileBin
             strNewData = strNewData & vbCrLf & strKeyName & "=" & strString
         End If
 
-        PutToIniFileBinFromString(strNewData, strFileName)
+        nReturnCode = PutToIniFileBinFromString(strNewData, strFileName)
 
         Return (nReturnCode)
     End Function
@@ -194,15 +196,15 @@ Public Class IniFileBin
             Dim bf As New BinaryFormatter
             bf.Binder = New StringOnlyBinder()
             obj = bf.Deserialize(fs)
+            If Not obj Is Nothing Then
+                strDataDepured = CStr(obj)
+                strData = DecryptString(strDataDepured, "INI_FILE_KEY_PLACEHOLDER")
+            End If
         Catch
             strData = ""
             nReturnCode = 1
         Finally
             If Not fs Is Nothing Then fs.Close()
-            If Not obj Is Nothing Then
-                strDataDepured = CStr(obj)
-                strData = DecryptString(strDataDepured, "INI_FILE_KEY_PLACEHOLDER")
-            End If
         End Try
 
         Return nReturnCode
