@@ -145,8 +145,8 @@ Public Class ClientForm
         V_strDatPath = strDatPath
         Dim ts As New Threading.ThreadStart(AddressOf M_ReadEditWriteThread)
         trd = New Threading.Thread(ts)
-        trd.Start()
         V_Thread = trd
+        trd.Start()
 
     End Sub
 
@@ -358,8 +358,8 @@ Public Class ClientForm
         V_strDatPath = strDatPath
         Dim ts As New Threading.ThreadStart(AddressOf M_DownloadThread)
         trd = New Threading.Thread(ts)
-        trd.Start()
         V_Thread = trd
+        trd.Start()
 
     End Sub
 
@@ -421,8 +421,8 @@ Public Class ClientForm
         V_strDatPath = strDatPath
         Dim ts As New Threading.ThreadStart(AddressOf M_EditFileThread)
         trd = New Threading.Thread(ts)
-        trd.Start()
         V_Thread = trd
+        trd.Start()
     End Sub
 
     '******************************************************************
@@ -495,8 +495,8 @@ Public Class ClientForm
         V_strDatPath = strDatPath
         Dim ts As New Threading.ThreadStart(AddressOf M_UploadThread)
         trd = New Threading.Thread(ts)
-        trd.Start()
         V_Thread = trd
+        trd.Start()
 
     End Sub
 
@@ -755,7 +755,7 @@ Public Class ClientForm
 
     Private Sub frmClient_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         '--- 最小化ボタンだけでウィンドウを閉じる(タスクトレイにだけアイコンを表示する）;
-        ' Application.Exit (終了) passes: Mono raises this before it quits, .NET does not.
+        ' Application.Exit (終了) passes: it raises this too, with ApplicationExitCall.
         If e.CloseReason = CloseReason.UserClosing Then
             e.Cancel = True ' 閉じるボタンなどによる終了をキャンセルする
             Me.Visible = False ' フォームを見えなくする
@@ -819,8 +819,9 @@ Public Class ClientForm
 
     Private Sub QuitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles QuitToolStripMenuItem.Click, btnQuit.Click
 
-        If Not V_Thread Is Nothing Then
-            M_AbortThread(V_Thread, 1000, 5)
+        Dim trd As Threading.Thread = V_Thread ' the worker may clear V_Thread meanwhile
+        If Not trd Is Nothing Then
+            M_AbortThread(trd, 1000, 5)
         End If
         notifyICon.Visible = False
         Application.Exit()
