@@ -263,7 +263,7 @@ Public Class ClientForm
         Config.SslL = V_udtUser.strSslL
         Config.SslS = V_udtUser.strSslS
         Config.SslC = V_udtUser.strSslC
-        Config.SslIssureCN = V_udtUser.strSslIssuerCN
+        Config.SslIssuerCN = V_udtUser.strSslIssuerCN
         Config.CfgBtn = 0
 
         If Config.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
@@ -285,7 +285,7 @@ Public Class ClientForm
                 V_udtUser.strSslL = Config.SslL
                 V_udtUser.strSslS = Config.SslS
                 V_udtUser.strSslC = Config.SslC
-                V_udtUser.strSslIssuerCN = Config.SslIssureCN
+                V_udtUser.strSslIssuerCN = Config.SslIssuerCN
                 Call IniFileBin.WriteBinIniFile("User", "Host", V_udtUser.strHost, strPath)
                 Call IniFileBin.WriteBinIniFile("User", "Port", V_udtUser.nPort, strPath)
                 Call IniFileBin.WriteBinIniFile("User", "Name", V_udtUser.strID, strPath)
@@ -656,12 +656,12 @@ Public Class ClientForm
                                                            & "L=" & V_udtUser.strSslL & ", " _
                                                            & "S=" & V_udtUser.strSslS & ", " _
                                                            & "C=" & V_udtUser.strSslC
-                    Dim issureCn As String = "CN=" & V_udtUser.strSslIssuerCN
+                    Dim issuerCn As String = "CN=" & V_udtUser.strSslIssuerCN
 
                     Dim valDate As DateTime = DateTime.Parse(element.Certificate.GetEffectiveDateString)
                     Dim expDate As DateTime = DateTime.Parse(element.Certificate.GetExpirationDateString)
                     If ((element.Certificate.Subject = strSsl) And _
-                        (element.Certificate.Issuer = issureCn)) AndAlso _
+                        (element.Certificate.Issuer = issuerCn)) AndAlso _
                         ((valDate.CompareTo(DateTime.Today) < 0) And _
                         (expDate.CompareTo(DateTime.Today) > 0)) Then
                         ValidateServerCertificate = True

@@ -88,7 +88,7 @@ Public Class ConfigForm
             txtC.Text = value
         End Set
     End Property
-    Public Property SslIssureCN() As String
+    Public Property SslIssuerCN() As String
         Get
             Return txtIssuerCN.Text
         End Get
