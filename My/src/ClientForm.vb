@@ -794,14 +794,14 @@ Public Class ClientForm
 
     End Sub
 
-    Private Sub DownloadToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDownload.Click
+    Private Sub btnDownload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDownload.Click
         If V_Thread Is Nothing Then
             M_UpdateButton(False)
             M_StartDownloadThread(V_udtUser.strDat1Path)
         End If
     End Sub
 
-    Private Sub EditToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnEdit.Click
+    Private Sub btnEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnEdit.Click
         If V_Thread Is Nothing Then
             M_UpdateButton(False)
             M_StartEditFileThread(V_udtUser.strDat1Path)
@@ -809,7 +809,7 @@ Public Class ClientForm
 
     End Sub
 
-    Private Sub UploadToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnUpload.Click
+    Private Sub btnUpload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnUpload.Click
         If V_Thread Is Nothing Then
             M_UpdateButton(False)
             M_StartUploadThread(V_udtUser.strDat1Path)
