@@ -38,9 +38,8 @@ Public Class IniFileBin
         Dim nIndex As Integer = 0
         Dim strValue As String = ""
         Dim strData As String = ""
-        ' (so many variables needed)
-        Dim PG_cntr As Object = 0           ' Program Counter
-        Dim nRowsInBuff As Object = 0       ' Rows in Buffers
+        Dim nSectionFound As Object = 0     ' 1 once the section's header is found
+        Dim nDone As Object = 0             ' 1 once the entry is handled
         Dim strNewData As String = ""
 
         On Error Resume Next
@@ -60,22 +59,22 @@ Public Class IniFileBin
             strValue = strValue.Trim(vbCrLf)
             strValue = strValue.Trim(vbLf)
 
-            If nRowsInBuff = 0 Then ' ONLY IF WE NOT REPLACED THE ENTRY THEN WE CONTINUE WITH THE WORK.
+            If nDone = 0 Then ' ONLY IF WE NOT REPLACED THE ENTRY THEN WE CONTINUE WITH THE WORK.
                 If Not String.IsNullOrEmpty(strValue) Then
                     If Not (strValue.Replace(" ", "") = "" And strValue(0) = ";" And strValue(0) = "#" And strValue(0) = "=") Then ' Ignore Comments 
                         If strValue(0) = "[" And strValue(strValue.Length - 1) = "]" Then
                             If strSectionName = strValue.Substring(1, strValue.Length - 2) Then
-                                PG_cntr = 1
-                            ElseIf PG_cntr <> 0 And nRowsInBuff = 0 Then
+                                nSectionFound = 1
+                            ElseIf nSectionFound <> 0 And nDone = 0 Then
                                 strNewData = strNewData & vbCrLf & strKeyName & "=" & strString
-                                nRowsInBuff = 1
+                                nDone = 1
                             End If
                         Else
-                            If PG_cntr <> 0 Then
+                            If nSectionFound <> 0 Then
                                 If strValue.IndexOf("=") > 0 Then
                                     If strKeyName = strValue.Substring(0, strValue.IndexOf("=")) Then
                                         strValue = strValue.Substring(0, strValue.IndexOf("=") + 1) & strString
-                                        nRowsInBuff = 1
+                                        nDone = 1
                                     End If
                                 End If
                             End If
@@ -88,8 +87,8 @@ Public Class IniFileBin
         Next nIndex
 
         ' NOW WE WRITE THE FILE
-        If nRowsInBuff = 0 Then  'WE STILL NOT HAVE THE SECTION AND THE RECORD TO INSERT. IT WILL APPEND AT THE FINAL OF FILE
-            If PG_cntr = 0 Then
+        If nDone = 0 Then  'WE STILL NOT HAVE THE SECTION AND THE RECORD TO INSERT. IT WILL APPEND AT THE FINAL OF FILE
+            If nSectionFound = 0 Then
                 strNewData = strNewData & IIf(String.IsNullOrEmpty(strNewData), "", vbCrLf) & "[" & strSectionName & "]"
             End If
             strNewData = strNewData & vbCrLf & strKeyName & "=" & strString
@@ -133,9 +132,8 @@ Public Class IniFileBin
         Dim nIndex As Integer = 0
         Dim strValue As String = ""
         Dim strData As String = ""
-        ' (so many variables needed)
-        Dim PG_cntr As Object = 0           ' Program Counter
-        Dim nRowsInBuff As Object = 0       ' Rows in Buffers
+        Dim nSectionFound As Object = 0     ' 1 once the section's header is found
+        Dim nDone As Object = 0             ' 1 once the entry is handled
 
         On Error Resume Next
 
@@ -156,17 +154,17 @@ Public Class IniFileBin
                 If Not (strValue.Replace(" ", "") = "" And strValue(0) = ";" And strValue(0) = "#" And strValue(0) = "=") Then ' Ignore Comments 
                     If strValue(0) = "[" And strValue(strValue.Length - 1) = "]" Then
                         If strSectionName = strValue.Substring(1, strValue.Length - 2) Then
-                            PG_cntr = 1
-                        ElseIf PG_cntr <> 0 And nRowsInBuff = 0 Then
-                            nRowsInBuff = 1
+                            nSectionFound = 1
+                        ElseIf nSectionFound <> 0 And nDone = 0 Then
+                            nDone = 1
                             Exit For
                         End If
                     Else
-                        If PG_cntr <> 0 Then
+                        If nSectionFound <> 0 Then
                             If strValue.IndexOf("=") > 0 Then
                                 If strKeyName = strValue.Substring(0, strValue.IndexOf("=")) Then
                                     strDefault = strValue.Substring(strValue.IndexOf("=") + 1)
-                                    nRowsInBuff = 1
+                                    nDone = 1
                                     Exit For
                                 End If
                             End If
