@@ -105,8 +105,6 @@ Public Class ClientForm
     Private Sub M_Start(ByVal strPath As String)
 
         Dim nRet As Integer = 0
-        Dim btn As Integer = 0
-        Dim nCounter As Integer = 0
         Dim btnCfg As Integer = 0
 
         If M_ShowConnectDialog(strPath, btnCfg) = 0 Then
